@@ -21,4 +21,8 @@ Module Module1
                                                                                  ByVal doca As Integer, _
                                                                                  ByVal prlow As Integer) As Integer
 
+    Sub Main(args As String())
+        Console.WriteLine(SetPDFlocked(args(0), args(1), args(2), args(3), args(4), args(5), args(6), args(7), args(8), args(9), args(10), args(11)))
+    End Sub
+
 End Module
