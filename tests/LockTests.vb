@@ -22,16 +22,21 @@ Public Class LockTests
         Return file
     End Function
 
+    ' Asserts that qpdf, given the owner password, shows each line of the file's encryption.
+    Private Shared Sub AssertShows(file As String, ParamArray lines As String())
+        Dim shown = Qpdf("--show-encryption", "--password=owner", file).Text
+        For Each line In lines
+            Assert.Contains(line, shown)
+        Next
+    End Sub
+
     <Fact>
     Sub Locks128BitsWithEachPermissionAsAsked()
         Dim file = NewPdf()
         Assert.Equal("1", Start(file, "owner", "reader", "128", "1", "0", "0", "1", "0", "1", "0", "1"))
-        Dim shown = Qpdf("--show-encryption", "--password=owner", file).Text
-        For Each line In {"R = 3", "User password = reader", "extract for accessibility: allowed", "extract for any purpose: not allowed",
-                          "print low resolution: allowed", "print high resolution: not allowed", "modify document assembly: not allowed",
-                          "modify forms: allowed", "modify annotations: not allowed", "modify other: not allowed"}
-            Assert.Contains(line, shown)
-        Next
+        AssertShows(file, "R = 3", "User password = reader", "extract for accessibility: allowed", "extract for any purpose: not allowed",
+                    "print low resolution: allowed", "print high resolution: not allowed", "modify document assembly: not allowed",
+                    "modify forms: allowed", "modify annotations: not allowed", "modify other: not allowed")
         Assert.NotEqual(0, Qpdf("--check", file).Code)
     End Sub
 
@@ -39,11 +44,8 @@ Public Class LockTests
     Sub Locks40BitsWithItsFourPermissions()
         Dim file = NewPdf()
         Assert.Equal("1", Start(file, "owner", "reader", "40", "1", "0", "1", "0", "0", "0", "0", "0"))
-        Dim shown = Qpdf("--show-encryption", "--password=owner", file).Text
-        For Each line In {"R = 2", "print high resolution: allowed", "extract for any purpose: not allowed",
-                          "modify other: allowed", "modify annotations: not allowed"}
-            Assert.Contains(line, shown)
-        Next
+        AssertShows(file, "R = 2", "print high resolution: allowed", "extract for any purpose: not allowed",
+                    "modify other: allowed", "modify annotations: not allowed")
     End Sub
 
     <Fact>
